@@ -189,6 +189,23 @@ Namespace Sytaza.Traductor
 		End Sub
 
 
+		''' <summary>
+		''' Returns the whole text of the file Idioma.Codigo + ".po" under RutaDiccionarios, subfolders searched, or an
+		''' empty string where there is none. DiccionarioCargado keeps the last text read, keyed by code.
+		''' </summary>
+		Private Function ObtenerContenidoTraduccion(ByVal Idioma As Traductor_Idioma) As String
+			If DiccionarioCargado.Key <> Idioma.Codigo Then
+				Dim Contenido As String = String.Empty
+				For Each Archivo As String In My.Computer.FileSystem.GetFiles(RutaDiccionarios, SearchOption.SearchAllSubDirectories, Idioma.Codigo & ".po")
+					Contenido = My.Computer.FileSystem.ReadAllText(Archivo)
+					Exit For
+				Next
+				DiccionarioCargado = New KeyValuePair(Of String, String)(Idioma.Codigo, Contenido)
+			End If
+
+			Return DiccionarioCargado.Value
+		End Function
+
 		Public Function __Traducir(ByVal Cadena As String) As String
 			Return __Traducir(Cadena, GestorTraducciones.IdiomaEnUso)
 		End Function
