@@ -1,0 +1,83 @@
+Imports System.Diagnostics
+
+Public Class frmPrincipalTests
+
+    Const VK_NUMLOCK = &H90
+
+    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Long, ByVal dwExtraInfo As Long)
+
+    ' The form starts minimized and hides itself; a hidden button ignores PerformClick. Under
+    ' Mono, Restaurar's Show applies the minimized state again and the form hides itself once
+    ' more while the window manager restores the window, so it is shown once it is Normal.
+    Private Shared Function AbrirRestaurado() As frmPrincipal
+        Dim Formulario As New frmPrincipal()
+        Formulario.Show()
+        Esperar()
+        Formulario.mnuRestaurar.PerformClick()
+        Esperar()
+        Formulario.Show()
+        Return Formulario
+    End Function
+
+    Private Shared Sub Esperar()
+        For i As Integer = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub StartTurnsNumLockOn()
+        If frmPrincipal.GetKeyState(VK_NUMLOCK) = 1 Then keybd_event(VK_NUMLOCK, 0, 0, 0)
+        Using Formulario As frmPrincipal = AbrirRestaurado()
+            Assert.Equal(1S, frmPrincipal.GetKeyState(VK_NUMLOCK))
+            Assert.Equal("Bloq Num está activado", Formulario.lblEstado.Text)
+            Assert.Equal(Color.ForestGreen, Formulario.lblEstado.ForeColor)
+            Assert.Equal("Desactivar", Formulario.btnActivar.Text)
+            Assert.False(Formulario.btnActivar.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManualSwitchTurnsNumLockOffUntilKeptOnAgain()
+        Using Formulario As frmPrincipal = AbrirRestaurado()
+            Formulario.chkEvitarCambios.Checked = False
+            Assert.True(Formulario.btnActivar.Enabled)
+
+            Formulario.btnActivar.PerformClick()
+            Assert.Equal(0S, frmPrincipal.GetKeyState(VK_NUMLOCK))
+            Assert.Equal("Bloq Num está desactivado", Formulario.lblEstado.Text)
+            Assert.Equal(Color.Crimson, Formulario.lblEstado.ForeColor)
+            Assert.Equal("Activar", Formulario.btnActivar.Text)
+
+            ' The timer ticks every 2 s and turns it back on while it is kept on.
+            Formulario.chkEvitarCambios.Checked = True
+            Dim Reloj As Stopwatch = Stopwatch.StartNew()
+            While frmPrincipal.GetKeyState(VK_NUMLOCK) = 0 AndAlso Reloj.ElapsedMilliseconds < 5000
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+            Assert.Equal(1S, frmPrincipal.GetKeyState(VK_NUMLOCK))
+            Assert.Equal("Bloq Num está activado", Formulario.lblEstado.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrayMenuMinimizesAndRestores()
+        Using Formulario As frmPrincipal = AbrirRestaurado()
+            Formulario.mnuMinimizar.PerformClick()
+            Esperar()
+            Assert.False(Formulario.Visible)
+            Assert.False(Formulario.mnuMinimizar.Available)
+            Assert.True(Formulario.mnuRestaurar.Available)
+
+            ' See AbrirRestaurado: Visible stays False under Mono while the window is back.
+            Formulario.mnuRestaurar.PerformClick()
+            Esperar()
+            Assert.Equal(FormWindowState.Normal, Formulario.WindowState)
+            Assert.True(Formulario.mnuMinimizar.Available)
+            Assert.False(Formulario.mnuRestaurar.Available)
+        End Using
+    End Sub
+
+End Class
