@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Threading
 Imports SymeMex.Sytaza.Traductor
 
@@ -23,11 +22,7 @@ Public Class GestorTraduccionesTests
             GestorTraducciones.IdiomaEnUso = Traductor_Idioma.ObtenerIdiomaPorCodigo("en-US")
             GestorTraducciones.Instancia.__TraducirFormulario(Formulario)
             GestorTraducciones.Instancia.__TraducirObjetos(Formulario.icono, Formulario.Name)
-            Dim Reloj As Stopwatch = Stopwatch.StartNew()
-            While Formulario.lblEstado.Text <> "Num Lock is on" AndAlso Reloj.ElapsedMilliseconds < 5000
-                Application.DoEvents()
-                Thread.Sleep(50)
-            End While
+            frmPrincipalTests.Esperar(Function() Formulario.lblEstado.Text = "Num Lock is on", 5000)
             Assert.Equal("Num Lock is on", Formulario.lblEstado.Text)
             Assert.Equal("Turn off", Formulario.btnActivar.Text)
             Assert.Equal("Keep on", Formulario.chkEvitarCambios.Text)

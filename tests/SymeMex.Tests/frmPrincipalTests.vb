@@ -19,11 +19,13 @@ Public Class frmPrincipalTests
         Return Formulario
     End Function
 
-    Private Shared Sub Esperar()
-        For i As Integer = 1 To 10
+    ' Runs the form's messages until Hasta holds or Milisegundos have passed.
+    Friend Shared Sub Esperar(Optional ByVal Hasta As Func(Of Boolean) = Nothing, Optional ByVal Milisegundos As Integer = 500)
+        Dim Reloj As Stopwatch = Stopwatch.StartNew()
+        Do
             Application.DoEvents()
             Threading.Thread.Sleep(50)
-        Next
+        Loop Until (Hasta IsNot Nothing AndAlso Hasta()) OrElse Reloj.ElapsedMilliseconds >= Milisegundos
     End Sub
 
     <Fact>
@@ -52,11 +54,7 @@ Public Class frmPrincipalTests
 
             ' The timer ticks every 2 s and turns it back on while it is kept on.
             Formulario.chkEvitarCambios.Checked = True
-            Dim Reloj As Stopwatch = Stopwatch.StartNew()
-            While frmPrincipal.GetKeyState(VK_NUMLOCK) = 0 AndAlso Reloj.ElapsedMilliseconds < 5000
-                Application.DoEvents()
-                Threading.Thread.Sleep(50)
-            End While
+            Esperar(Function() frmPrincipal.GetKeyState(VK_NUMLOCK) = 1, 5000)
             Assert.Equal(1S, frmPrincipal.GetKeyState(VK_NUMLOCK))
             Assert.Equal("Bloq Num está activado", Formulario.lblEstado.Text)
         End Using
