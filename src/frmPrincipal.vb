@@ -2,8 +2,8 @@ Imports System.Threading
 Imports SymeMex.Sytaza.Traductor
 
 Public Class frmPrincipal
-    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Long, ByVal dwExtraInfo As Long)
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
+    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As IntPtr)
+    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
     Public Declare Function GetKeyState Lib "user32" (ByVal ByValnVirtKey As Integer) As Short
 
     Const KEYEVENTF_KEYUP = &H2
@@ -54,9 +54,10 @@ Public Class frmPrincipal
 
     Private Sub ActivarDesactivar(sender As Object, e As EventArgs) Handles btnActivar.Click
         symemexON()
-        ' Lets the simulated key events be processed before the state is read back; this blocks
-        ' the window for 300 ms.
+        ' Waits 300 ms for the simulated key events, then takes them from the window's queue so
+        ' that the state read back is the new one.
         Thread.Sleep(300)
+        Application.DoEvents()
         EscribirEstado()
     End Sub
 
@@ -74,7 +75,10 @@ Public Class frmPrincipal
     End Sub
 
     Private Sub Salir(sender As Object, e As EventArgs) Handles mnuSalir.Click
-        End
+        ' Takes the icon out of the tray, then closes the form, which ends the program and disposes
+        ' its components.
+        icono.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub Minimizar(sender As Object, e As EventArgs) Handles mnuMinimizar.Click

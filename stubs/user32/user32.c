@@ -6,7 +6,7 @@
 
 static unsigned char activada[256];
 
-void keybd_event(unsigned char bVk, unsigned char bScan, long dwFlags, long dwExtraInfo)
+void keybd_event(unsigned char bVk, unsigned char bScan, unsigned int dwFlags, unsigned long dwExtraInfo)
 {
     if (!(dwFlags & KEYEVENTF_KEYUP))
         activada[bVk] = !activada[bVk];

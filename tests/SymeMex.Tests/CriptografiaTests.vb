@@ -50,6 +50,11 @@ Public Class CriptografiaTests
             Assert.NotEqual(File.ReadAllBytes(UnaClave), File.ReadAllBytes(DosClaves))
             DesencriptarFichero(DosClaves, Restaurado, "clave", "otra")
             Assert.Equal(Datos, File.ReadAllBytes(Restaurado))
+
+            ' A wrong key fails on the padding, and both files are closed all the same.
+            Assert.ThrowsAny(Of Security.Cryptography.CryptographicException)(Function() DesencriptarFichero(UnaClave, Restaurado, "otra"))
+            File.Open(UnaClave, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+            File.Open(Restaurado, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Finally
             For Each Ruta As String In {Original, UnaClave, DosClaves, Restaurado}
                 File.Delete(Ruta)

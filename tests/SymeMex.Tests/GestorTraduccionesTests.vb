@@ -38,12 +38,20 @@ Public Class GestorTraduccionesTests
     End Sub
 
     <Fact>
-    Public Sub DiccionariosDisponiblesListsEnglishAndSpanish()
+    Public Sub DiccionariosDisponiblesListsEnglishAndSpanishOrSpanishAloneWithNoFolder()
         Dim Codigos As New List(Of String)
         For Each Idioma As Traductor_Idioma In GestorTraducciones.Instancia.DiccionariosDisponibles
             Codigos.Add(Idioma.Codigo)
         Next
         Assert.Equal({"en-US", "es-ES"}, Codigos)
+
+        Dim Carpeta As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmPrincipal).Assembly.Location), "Languages")
+        IO.Directory.Move(Carpeta, Carpeta & ".aparte")
+        Try
+            Assert.Equal("es-ES", GestorTraducciones.Instancia.DiccionariosDisponibles.Single().Codigo)
+        Finally
+            IO.Directory.Move(Carpeta & ".aparte", Carpeta)
+        End Try
     End Sub
 
     <Fact>

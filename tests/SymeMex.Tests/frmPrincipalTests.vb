@@ -4,7 +4,7 @@ Public Class frmPrincipalTests
 
     Const VK_NUMLOCK = &H90
 
-    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Long, ByVal dwExtraInfo As Long)
+    Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As IntPtr)
 
     ' The form starts minimized and hides itself; a hidden button ignores PerformClick. Under
     ' Mono, Restaurar's Show applies the minimized state again and the form hides itself once
@@ -61,7 +61,7 @@ Public Class frmPrincipalTests
     End Sub
 
     <Fact>
-    Public Sub TrayMenuMinimizesAndRestores()
+    Public Sub TrayMenuMinimizesRestoresAndExits()
         Using Formulario As frmPrincipal = AbrirRestaurado()
             Formulario.mnuMinimizar.PerformClick()
             Esperar()
@@ -75,6 +75,13 @@ Public Class frmPrincipalTests
             Assert.Equal(FormWindowState.Normal, Formulario.WindowState)
             Assert.True(Formulario.mnuMinimizar.Available)
             Assert.False(Formulario.mnuRestaurar.Available)
+
+            ' Salir takes the icon out of the tray and closes the form.
+            Dim IconoLiberado As Boolean = False
+            AddHandler Formulario.icono.Disposed, Sub() IconoLiberado = True
+            Formulario.mnuSalir.PerformClick()
+            Assert.True(IconoLiberado)
+            Assert.True(Formulario.IsDisposed)
         End Using
     End Sub
 

@@ -101,11 +101,13 @@ Namespace Sytaza.Traductor
 				Dim Idioma As Traductor_Idioma
 
 				' Each file name without its extension must be a language code. Subfolders are
-				' searched too.
-				For Each Archivo In My.Computer.FileSystem.GetFiles(RutaDiccionarios, SearchOption.SearchAllSubDirectories, "*.po")
-					Idioma = Traductor_Idioma.ObtenerIdiomaPorCodigo(System.IO.Path.GetFileNameWithoutExtension(Archivo))
-					Resultados.Add(Idioma)
-				Next
+				' searched too. With no dictionaries folder, es-ES alone is listed.
+				If My.Computer.FileSystem.DirectoryExists(RutaDiccionarios) Then
+					For Each Archivo In My.Computer.FileSystem.GetFiles(RutaDiccionarios, SearchOption.SearchAllSubDirectories, "*.po")
+						Idioma = Traductor_Idioma.ObtenerIdiomaPorCodigo(System.IO.Path.GetFileNameWithoutExtension(Archivo))
+						Resultados.Add(Idioma)
+					Next
+				End If
 
 				'Siempre está incluído el idioma "es-ES"
 				Resultados.Add(Traductor_Idioma.ObtenerIdiomaPorCodigo("es-ES"))
@@ -370,6 +372,8 @@ Namespace Sytaza.Traductor
 				Else
 					Return 1
 				End If
+			ElseIf elementB IsNot Nothing Then
+				Return -1
 			Else
 				Return 0
 			End If

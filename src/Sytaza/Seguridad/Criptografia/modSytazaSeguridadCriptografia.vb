@@ -50,19 +50,20 @@ Public Module modSytazaSeguridadCriptografia
             Dim buffer() As Byte
             Dim CadenaMD5 As String = ""
             Dim md5 As New MD5CryptoServiceProvider()
-            Dim Fichero As FileStream
+            Dim Fichero As FileStream = Nothing
 
             Try
 
                 Fichero = File.Open(RutaFichero, FileMode.Open, FileAccess.Read)
                 buffer = md5.ComputeHash(Fichero)
-                Fichero.Close()
 
                 CadenaMD5 = BitConverter.ToString(buffer)
                 CadenaMD5 = CadenaMD5.Replace("-", "")
 
             Catch e As Exception
                 Throw New Exception("Error en el cálculo MD5 del fichero", e)
+            Finally
+                If Fichero IsNot Nothing Then Fichero.Close()
             End Try
 
             Return CadenaMD5
@@ -141,9 +142,13 @@ Public Module modSytazaSeguridadCriptografia
         Catch ex As Exception
             Throw ex
         Finally
-            If cs IsNot Nothing Then cs.Close()
-            If FS IsNot Nothing Then FS.Close()
-            If Fso IsNot Nothing Then Fso.Close()
+            ' With a wrong key the padding is invalid and cs.Close throws; the files are closed all the same.
+            Try
+                If cs IsNot Nothing Then cs.Close()
+            Finally
+                If FS IsNot Nothing Then FS.Close()
+                If Fso IsNot Nothing Then Fso.Close()
+            End Try
         End Try
     End Function
 
