@@ -193,15 +193,17 @@ Namespace Sytaza.Traductor
 
 		''' <summary>
 		''' Returns the whole text of the file Idioma.Codigo + ".po" under RutaDiccionarios, subfolders searched, or an
-		''' empty string where there is none. DiccionarioCargado keeps the last text read, keyed by code.
+		''' empty string where there is none or no such folder. DiccionarioCargado keeps the last text read, keyed by code.
 		''' </summary>
 		Private Function ObtenerContenidoTraduccion(ByVal Idioma As Traductor_Idioma) As String
 			If DiccionarioCargado.Key <> Idioma.Codigo Then
 				Dim Contenido As String = String.Empty
-				For Each Archivo As String In My.Computer.FileSystem.GetFiles(RutaDiccionarios, SearchOption.SearchAllSubDirectories, Idioma.Codigo & ".po")
-					Contenido = My.Computer.FileSystem.ReadAllText(Archivo)
-					Exit For
-				Next
+				If My.Computer.FileSystem.DirectoryExists(RutaDiccionarios) Then
+					For Each Archivo As String In My.Computer.FileSystem.GetFiles(RutaDiccionarios, SearchOption.SearchAllSubDirectories, Idioma.Codigo & ".po")
+						Contenido = My.Computer.FileSystem.ReadAllText(Archivo)
+						Exit For
+					Next
+				End If
 				DiccionarioCargado = New KeyValuePair(Of String, String)(Idioma.Codigo, Contenido)
 			End If
 
