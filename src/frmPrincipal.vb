@@ -4,7 +4,7 @@ Imports SymeMex.Sytaza.Traductor
 Public Class frmPrincipal
     Private Declare Sub keybd_event Lib "user32" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As IntPtr)
     Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
-    Public Declare Function GetKeyState Lib "user32" (ByVal ByValnVirtKey As Integer) As Short
+    Public Declare Function GetKeyState Lib "user32" (ByVal nVirtKey As Integer) As Short
 
     Const KEYEVENTF_KEYUP = &H2
     Const VK_SYMEMEX = &H90

@@ -38,8 +38,8 @@ Public Module modSytazaSeguridadCriptografia
         Dim Codificador As New UnicodeEncoding
         Dim ByteArray() As Byte = Codificador.GetBytes(Cadena)
 
-        Dim MD5 As New SHA256Managed
-        Dim HashValue() As Byte = MD5.ComputeHash(ByteArray)
+        Dim Sha256 As New SHA256Managed
+        Dim HashValue() As Byte = Sha256.ComputeHash(ByteArray)
 
         Return Convert.ToBase64String(HashValue)
 
