@@ -56,9 +56,7 @@ Friend Module Sytaza
     Public Function CrearObjetoClaseString(ByVal eNombreClase As String) As Object
         Try
             Dim Tipo As System.Type = System.Type.GetType(eNombreClase)
-            Dim ObjetoCreado As Object = Activator.CreateInstance(Tipo)
-
-            Return ObjetoCreado
+            Return Activator.CreateInstance(Tipo)
         Catch ex As Exception
             Return Nothing
         End Try

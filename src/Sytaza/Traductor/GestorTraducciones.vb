@@ -342,9 +342,7 @@ Namespace Sytaza.Traductor
 
 				If CallByName(Objeto, PropiedadesHijoColeccion, CallType.Get) Is Nothing Then Continue For
 
-				Dim ValorPropiedad As Object
-				For Each ValorPropiedadEnumerable As Object In CType(CallByName(Objeto, PropiedadesHijoColeccion, CallType.Get), IEnumerable)
-					ValorPropiedad = ValorPropiedadEnumerable
+				For Each ValorPropiedad As Object In CType(CallByName(Objeto, PropiedadesHijoColeccion, CallType.Get), IEnumerable)
 					' Children are keyed under the parent's identifier, giving keys such as
 					' Form.Panel.Button.Text.
 					__TraducirObjetos(ValorPropiedad, Idioma, Identificador)
@@ -370,7 +368,7 @@ Namespace Sytaza.Traductor
 		Private Shared Function OrdenarDiccionarios(ByVal elementA As Traductor_Idioma, ByVal elementB As Traductor_Idioma) As Integer
 			If elementA IsNot Nothing Then
 				If elementB IsNot Nothing Then
-					Return [String].Compare(elementA.Nombre, elementB.Nombre, StringComparison.OrdinalIgnoreCase)
+					Return String.Compare(elementA.Nombre, elementB.Nombre, StringComparison.OrdinalIgnoreCase)
 				Else
 					Return 1
 				End If
